@@ -34,7 +34,7 @@ Public Class frmMain
 
             ' The shutdown window runs from just past zero down to -WARNING_TIME seconds, so a
             ' tick that lands late still triggers the shutdown.
-            If SecondsToCount <= 0 And SecondsToCount > -WARNING_TIME Then
+            If SecondsToCount <= 0 And SecondsToCount >= -WARNING_TIME Then
                 lblTime.Text = "Shutdown Now"
 
                 frmWarning.lblWarning.Text = "This PC is shutting down now..."
@@ -325,6 +325,11 @@ Public Class frmMain
  
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim url As String = "http://www.shutdown-tools.example/"
-        System.Diagnostics.Process.Start(url)
+        Try
+            System.Diagnostics.Process.Start(url)
+        Catch ex As System.ComponentModel.Win32Exception
+            ' Mono cannot shell-execute a URL: hand it to the desktop's opener instead.
+            System.Diagnostics.Process.Start("xdg-open", url)
+        End Try
     End Sub
 End Class
