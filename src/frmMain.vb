@@ -73,6 +73,9 @@ Public Class frmMain
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' A scroll bar without TabStop leaves the focus in the field that its arrows step, as on
+        ' Windows; Mono would move the focus to it on a click.
+        GetType(Control).GetMethod("SetStyle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(vScrChange, New Object() {ControlStyles.Selectable, False})
         LoadSettings()
     End Sub
 

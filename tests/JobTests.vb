@@ -115,28 +115,36 @@ Public Class JobTests
             End Sub)
     End Sub
 
+    ' A left click on the up (or down) arrow, as the scroll bar receives it from the window system.
+    Private Shared Sub ClickArrow(ByVal up As Boolean)
+        Dim y = If(up, 2, Main.vScrChange.Height - 3)
+        Main.vScrChange.Refresh() ' Mono places the arrows when it paints them.
+        For Each msg In {&H201, &H202}
+            Raise(Main.vScrChange, "WndProc", Message.Create(Main.vScrChange.Handle, msg, New IntPtr(1), New IntPtr(y << 16 Or 5)))
+        Next
+    End Sub
+
     <Fact>
     Sub ArrowsStepTheFocusedFieldWithinItsRange()
         Run(Sub()
                 WriteSettings("12:59 AM")
                 Main.Show()
                 Main.txtMin.Focus()
-                Main.vScrChange.Value = 2
+                ClickArrow(up:=False)
                 Assert.Equal("58", Main.txtMin.Text)
-                Main.vScrChange.Value = 0
-                Main.vScrChange.Value = 0
+                ClickArrow(up:=True)
+                ClickArrow(up:=True)
                 Assert.Equal("59", Main.txtMin.Text)
                 Main.txtHour.Focus()
-                Main.vScrChange.Value = 0
+                ClickArrow(up:=True)
                 Assert.Equal("12", Main.txtHour.Text)
-                Main.vScrChange.Value = 2
+                ClickArrow(up:=False)
                 Assert.Equal("11", Main.txtHour.Text)
                 Main.txtAMPM.Focus()
-                Main.vScrChange.Value = 0
+                ClickArrow(up:=True)
                 Assert.Equal("PM", Main.txtAMPM.Text)
-                Main.vScrChange.Value = 2
+                ClickArrow(up:=False)
                 Assert.Equal("AM", Main.txtAMPM.Text)
-                Assert.Equal(1, Main.vScrChange.Value)
             End Sub)
     End Sub
 

@@ -65,7 +65,7 @@ Friend Module Ui
     End Function
 
     ''' <summary>Raises a protected event method, as the control does when a user acts on it.</summary>
-    Sub Raise(ByVal target As Object, ByVal method As String, ByVal e As EventArgs)
+    Sub Raise(ByVal target As Object, ByVal method As String, ByVal e As Object)
         target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
     End Sub
 
