@@ -114,7 +114,8 @@ int AdjustTokenPrivileges(int token, int disable_all, const TOKEN_PRIVILEGES *ne
 
 int ExitWindowsEx(int flags, int reason) {
     const char *action = (flags & 0x8) ? "power off" : (flags & 0x2) ? "reboot" : (flags & 0x1) ? "shut down" : "log off";
-    if (!shutdown_enabled) return fail(ERROR_PRIVILEGE_NOT_HELD);
+    /* an enabled privilege counts only while the calling thread's token still holds it */
+    if (!shutdown_enabled || !shutdown_held()) return fail(ERROR_PRIVILEGE_NOT_HELD);
     fprintf(stderr, "ExitWindowsEx: %s requested (flags 0x%x, reason 0x%x)\n", action, (unsigned)flags, (unsigned)reason);
     fflush(stderr);
     last_error = ERROR_SUCCESS;
