@@ -37,6 +37,7 @@ Friend Module APIFunctions
     Public Declare Function AdjustTokenPrivileges Lib "advapi32" (ByVal TokenHandle As Integer, ByVal DisableAllPrivileges As Integer, ByRef NewState As TOKEN_PRIVILEGES, ByVal BufferLength As Integer, ByRef PreviousState As TOKEN_PRIVILEGES, ByRef ReturnLength As Integer) As Integer
     Private Const ERROR_SUCCESS As Integer = 0
     Private Declare Function GetLastError Lib "kernel32.dll" () As Integer
+    Private Declare Function CloseHandle Lib "kernel32.dll" (ByVal hObject As Integer) As Integer
     Private Const ANYSIZE_ARRAY = 1
     Private Const FORMAT_MESSAGE_ALLOCATE_BUFFER As Integer = &H100
     Private Const FORMAT_MESSAGE_FROM_SYSTEM As Integer = &H1000
@@ -64,10 +65,10 @@ Friend Module APIFunctions
         ' block the power-off.
         ret = ExitWindowsEx(EWX_FORCEIFHUNG Or EWX_POWEROFF, SHTDN_REASON_FLAG_PLANNED)
 
-        ' A zero return means failure. GetLastError is read as the argument, before MsgBox makes
-        ' other calls that could overwrite it.
+        ' A zero return means failure. The runtime keeps the error that ExitWindowsEx left (a
+        ' Declare sets SetLastError), where a later call of its own could overwrite GetLastError.
         If (ret = 0) Then
-            MsgBox(("ExitWindowsEx - " & GetErrorMessage(GetLastError)), vbCritical)
+            MsgBox(("ExitWindowsEx - " & GetErrorMessage(Runtime.InteropServices.Marshal.GetLastWin32Error)), vbCritical)
         End If
         Return 0
     End Function
@@ -94,6 +95,7 @@ Friend Module APIFunctions
         tp.Attributes = SE_PRIVILEGE_ENABLED
         ' tpPrev receives the privilege's earlier state, and Len(tpPrev) gives its buffer size.
         AdjustTokenPrivileges(hToken, False, tp, Len(tpPrev), tpPrev, bufferNeeded)
+        CloseHandle(hToken)
         Return 0
 
     End Function

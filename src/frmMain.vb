@@ -22,13 +22,13 @@ Public Class frmMain
 
         SecondsToCount = DateDiff(DateInterval.Second, Now, DateSetting)
 
-        ' A setting that passed more than WARNING_TIME seconds ago is treated as tomorrow's time.
-        ' For example, with the setting at 10:00 and the clock at 10:02, the difference is -120
-        ' seconds, which becomes 86280.
-        If SecondsToCount < -WARNING_TIME Then
+        ' A setting that passed more than WARNING_TIME seconds ago moves on to the next day's time,
+        ' a day at a time. For example, with the setting at 10:00 and the clock at 10:02, the
+        ' difference is -120 seconds, which becomes 86280.
+        While SecondsToCount < -WARNING_TIME
             SecondsToCount += 86400
-
-        End If
+            DateSetting = DateAdd(DateInterval.Day, 1, DateSetting)
+        End While
 
         If chkEnabled.Checked Then
 
@@ -233,9 +233,9 @@ Public Class frmMain
                     & AddZeros(txtHour.Text, 2) & ":" & AddZeros(txtMin.Text, 2) & " " & txtAMPM.Text, "DD/MM/YYYY hh:mm tt")
             'Date Set to the settings date
             DateSetting = Date.ParseExact(ds, "dd/MMM/yyyy hh:mm tt", CultureInfo.InvariantCulture)
-            'If time is already past then add extra day
-            If (DateDiff(DateInterval.Minute, DateSetting, Now) > -WARNING_TIME) Then
-                DateAdd(DateInterval.Day, 1, DateSetting)
+            'If time is already past by more than WARNING_TIME seconds then add extra day, as the countdown does
+            If (DateDiff(DateInterval.Second, DateSetting, Now) > WARNING_TIME) Then
+                DateSetting = DateAdd(DateInterval.Day, 1, DateSetting)
             End If
 
         Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is FormatException

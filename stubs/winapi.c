@@ -3,6 +3,7 @@
  * which holds SeShutdownPrivilege only where the calling thread may reboot the machine (CAP_SYS_BOOT),
  * and ExitWindowsEx records the request on standard error. It never powers off, reboots or
  * signals anything. Build: gcc -shared -fPIC -o stubs/libwinapi.so stubs/winapi.c */
+#include <errno.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -45,7 +46,14 @@ static const struct { int code; const char *text; } messages[] = {
     {ERROR_PRIVILEGE_NOT_HELD, "A required privilege is not held by the client.\r\n"},
 };
 
-static int fail(int code) { last_error = code; return 0; }
+/* Mono hands errno to Marshal.GetLastWin32Error after a call declared with SetLastError. */
+static int fail(int code) { errno = last_error = code; return 0; }
+
+/* The index of an open token handle, or -1. */
+static int token_index(int token) {
+    if (token <= 0 || token % 4 || token / 4 > token_count || token_access[token / 4 - 1] < 0) return -1;
+    return token / 4 - 1;
+}
 
 /* The token holds SeShutdownPrivilege only while CAP_SYS_BOOT is in the thread's effective set. */
 static int shutdown_held(void) {
@@ -75,6 +83,13 @@ int OpenProcessToken(intptr_t process, int access, int *token) {
     return 1;
 }
 
+int CloseHandle(int handle) {
+    if (token_index(handle) < 0) return fail(ERROR_INVALID_HANDLE);
+    token_access[token_index(handle)] = -1;
+    last_error = ERROR_SUCCESS;
+    return 1;
+}
+
 int LookupPrivilegeValueA(const char *system, const char *name, int64_t *luid) {
     (void)system; /* only this machine */
     if (!name || strcasecmp(name, "SeShutdownPrivilege") != 0) return fail(ERROR_NO_SUCH_PRIVILEGE);
@@ -86,8 +101,8 @@ int LookupPrivilegeValueA(const char *system, const char *name, int64_t *luid) {
 int AdjustTokenPrivileges(int token, int disable_all, const TOKEN_PRIVILEGES *new_state,
                           int buffer_length, TOKEN_PRIVILEGES *previous, int *return_length) {
     int i, access, was = shutdown_enabled, all_assigned = 1;
-    if (token <= 0 || token % 4 || token / 4 > token_count) return fail(ERROR_INVALID_HANDLE);
-    access = token_access[token / 4 - 1];
+    if (token_index(token) < 0) return fail(ERROR_INVALID_HANDLE);
+    access = token_access[token_index(token)];
     if (!(access & TOKEN_ADJUST_PRIVILEGES) || (previous && !(access & TOKEN_QUERY)))
         return fail(ERROR_ACCESS_DENIED);
     if (previous && buffer_length < (int)sizeof *previous) {

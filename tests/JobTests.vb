@@ -162,6 +162,17 @@ Public Class JobTests
                 Assert.Equal("", Main.lblTime.Text)
                 Assert.Equal("Auto shutdown Dihentikan", Main.NotifyIcon.Text)
             End Sub)
+        ' A time that has passed moves on a day, and on again when the clock runs a day past it.
+        Run(Sub()
+                WriteSettings(-2)
+                Main.Show()
+                Dim setting = GetType(frmMain).GetField("DateSetting", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Assert.InRange(CDate(setting.GetValue(Main)), Now.AddDays(1).AddMinutes(-3), Now.AddDays(1))
+                setting.SetValue(Main, Now.AddDays(-1).AddMinutes(-2))
+                Main.chkEnabled.Checked = True
+                Tick()
+                Assert.Matches("^Shutdown in 23:5[78]:[0-5]\d$", Main.lblTime.Text)
+            End Sub)
     End Sub
 
     <Fact>
