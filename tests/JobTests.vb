@@ -20,8 +20,18 @@ Public Class JobTests
         End Get
     End Property
 
+    Private Shared ReadOnly DateSetting As Reflection.FieldInfo = GetType(frmMain).GetField("DateSetting", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
     Private Shared Sub Tick()
         Raise(Main.tmrCountdown, "OnTick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Opens the main window with the time minutesAhead from now, ticks Enabled, and lets one tick pass.</summary>
+    Private Shared Sub ShowEnabled(ByVal minutesAhead As Integer)
+        WriteSettings(minutesAhead)
+        Main.Show()
+        Main.chkEnabled.Checked = True
+        Tick()
     End Sub
 
     <Fact>
@@ -151,10 +161,7 @@ Public Class JobTests
     <Fact>
     Sub EnabledCountsDownInTheLabelAndTray()
         Run(Sub()
-                WriteSettings(120)
-                Main.Show()
-                Main.chkEnabled.Checked = True
-                Tick()
+                ShowEnabled(120)
                 Assert.Matches("^Shutdown in (1:59:[0-5]\d|2:00:00)$", Main.lblTime.Text)
                 Assert.Equal(Main.lblTime.Text, Main.NotifyIcon.Text)
                 Main.chkEnabled.Checked = False
@@ -166,9 +173,8 @@ Public Class JobTests
         Run(Sub()
                 WriteSettings(-2)
                 Main.Show()
-                Dim setting = GetType(frmMain).GetField("DateSetting", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Assert.InRange(CDate(setting.GetValue(Main)), Now.AddDays(1).AddMinutes(-3), Now.AddDays(1))
-                setting.SetValue(Main, Now.AddDays(-1).AddMinutes(-2))
+                Assert.InRange(CDate(DateSetting.GetValue(Main)), Now.AddDays(1).AddMinutes(-3), Now.AddDays(1))
+                DateSetting.SetValue(Main, Now.AddDays(-1).AddMinutes(-2))
                 Main.chkEnabled.Checked = True
                 Tick()
                 Assert.Matches("^Shutdown in 23:5[78]:[0-5]\d$", Main.lblTime.Text)
@@ -178,10 +184,7 @@ Public Class JobTests
     <Fact>
     Sub TheLastMinuteOpensTheWarning()
         Run(Sub()
-                WriteSettings(1)
-                Main.Show()
-                Main.chkEnabled.Checked = True
-                Tick()
+                ShowEnabled(1)
                 Assert.True(Warning.Visible)
                 Dim left = Warning.prg.Value
                 Assert.InRange(left, 1, 60)
@@ -194,10 +197,7 @@ Public Class JobTests
     Sub AbortCancelsThePendingShutdown()
         Dim shown = Run(
             Sub()
-                WriteSettings(1)
-                Main.Show()
-                Main.chkEnabled.Checked = True
-                Tick()
+                ShowEnabled(1)
                 Warning.cmdAbort.PerformClick()
                 Assert.False(Main.chkEnabled.Checked)
                 Assert.False(Warning.Visible)
@@ -211,10 +211,7 @@ Public Class JobTests
     Sub TheSetTimePowersOff()
         Dim shown = Run(
             Sub()
-                WriteSettings(0)
-                Main.Show()
-                Main.chkEnabled.Checked = True
-                Tick()
+                ShowEnabled(0)
                 Assert.Equal("Shutdown Now", Main.lblTime.Text)
                 Assert.Equal("This PC is shutting down now...", Warning.lblWarning.Text)
                 Assert.False(Warning.cmdAbort.Enabled)
@@ -228,7 +225,7 @@ Public Class JobTests
                 WriteSettings("07:05 PM")
                 Main.Show()
                 Main.chkEnabled.Checked = True
-                GetType(frmMain).GetField("DateSetting", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Main, Now.AddSeconds(-60))
+                DateSetting.SetValue(Main, Now.AddSeconds(-60))
                 Tick()
                 Assert.Equal("Shutdown Now", Main.lblTime.Text)
             End Sub)
