@@ -84,8 +84,9 @@ int OpenProcessToken(intptr_t process, int access, int *token) {
 }
 
 int CloseHandle(int handle) {
-    if (token_index(handle) < 0) return fail(ERROR_INVALID_HANDLE);
-    token_access[token_index(handle)] = -1;
+    int index = token_index(handle);
+    if (index < 0) return fail(ERROR_INVALID_HANDLE);
+    token_access[index] = -1;
     last_error = ERROR_SUCCESS;
     return 1;
 }
@@ -100,9 +101,9 @@ int LookupPrivilegeValueA(const char *system, const char *name, int64_t *luid) {
 
 int AdjustTokenPrivileges(int token, int disable_all, const TOKEN_PRIVILEGES *new_state,
                           int buffer_length, TOKEN_PRIVILEGES *previous, int *return_length) {
-    int i, access, was = shutdown_enabled, all_assigned = 1;
-    if (token_index(token) < 0) return fail(ERROR_INVALID_HANDLE);
-    access = token_access[token_index(token)];
+    int i, access, index = token_index(token), was = shutdown_enabled, all_assigned = 1;
+    if (index < 0) return fail(ERROR_INVALID_HANDLE);
+    access = token_access[index];
     if (!(access & TOKEN_ADJUST_PRIVILEGES) || (previous && !(access & TOKEN_QUERY)))
         return fail(ERROR_ACCESS_DENIED);
     if (previous && buffer_length < (int)sizeof *previous) {
