@@ -83,8 +83,6 @@ Friend Module APIFunctions
         Dim tp, tpPrev As TOKEN_PRIVILEGES
         Dim bufferNeeded As Long
 
-        Const SE_PRIVILEGE_ENABLED = &H2
-
         hProcess = GetCurrentProcess()
 
         OpenProcessToken(hProcess, TOKEN_ADJUST_PRIVILEGES Or TOKEN_QUERY, hToken)

@@ -26,7 +26,7 @@ Public Class frmMain
         ' a day at a time. For example, with the setting at 10:00 and the clock at 10:02, the
         ' difference is -120 seconds, which becomes 86280.
         While SecondsToCount < -WARNING_TIME
-            SecondsToCount += 86400
+            SecondsToCount += SECONDS_PER_DAY
             DateSetting = DateAdd(DateInterval.Day, 1, DateSetting)
         End While
 
