@@ -48,18 +48,17 @@ Friend Module APIFunctions
 
     Private Declare Function LookupPrivilegeValue Lib "advapi32.dll" Alias "LookupPrivilegeValueA" (ByVal lpSystemName As String, ByVal lpName As String, ByRef lpLuid As LARGE_INTEGER) As Integer
     Private API_ERROR_MAX As Integer = 255
-    Private Const SHTDN_REASON_FLAG_PLANNED As Integer = CInt(&H80000000)
+    Private Const SHTDN_REASON_FLAG_PLANNED As Integer = &H80000000
 
     ''' <summary>
     ''' Always returns 0. A failure is only shown to the user.
     ''' </summary>
     Function ShutDownPC()
         Dim ret As Integer
-        Dim key As Integer
 
         ' ExitWindowsEx refuses to power off unless SeShutdownPrivilege is enabled in this
         ' process's token, so the grant must come first.
-        key = GrantPrivilege(SE_SHUTDOWN_NAME)
+        GrantPrivilege(SE_SHUTDOWN_NAME)
 
         ' EWX_FORCEIFHUNG makes Windows end programs that stop responding instead of letting them
         ' block the power-off.
@@ -68,7 +67,7 @@ Friend Module APIFunctions
         ' A zero return means failure. The runtime keeps the error that ExitWindowsEx left (a
         ' Declare sets SetLastError), where a later call of its own could overwrite GetLastError.
         If (ret = 0) Then
-            MsgBox(("ExitWindowsEx - " & GetErrorMessage(Runtime.InteropServices.Marshal.GetLastWin32Error)), vbCritical)
+            MsgBox("ExitWindowsEx - " & GetErrorMessage(Runtime.InteropServices.Marshal.GetLastWin32Error), vbCritical)
         End If
         Return 0
     End Function
@@ -79,7 +78,6 @@ Friend Module APIFunctions
     ''' </summary>
     Function GrantPrivilege(ByVal PrivalageName As String) As Integer
         Dim hProcess, hToken As Long
-        Dim bResult As Boolean
         Dim tp, tpPrev As TOKEN_PRIVILEGES
         Dim bufferNeeded As Long
 
@@ -99,7 +97,6 @@ Friend Module APIFunctions
     End Function
 
     Public Function GetErrorMessage(ByVal ErrorNo As Integer) As String
-        Dim ret As Integer
         Dim strMsg As String
 
         ' The buffer is pre-sized to API_ERROR_MAX, the same size passed as nSize, so the message
@@ -107,8 +104,8 @@ Friend Module APIFunctions
         strMsg = Space$(API_ERROR_MAX)
         ' The message comes from the system table in the default language. IGNORE_INSERTS is
         ' needed because no arguments are passed, so placeholders such as %1 stay as literal text.
-        ret = FormatMessage(FORMAT_MESSAGE_FROM_SYSTEM Or FORMAT_MESSAGE_IGNORE_INSERTS, 0, ErrorNo, 0, strMsg, _
-                            API_ERROR_MAX, 0)
+        FormatMessage(FORMAT_MESSAGE_FROM_SYSTEM Or FORMAT_MESSAGE_IGNORE_INSERTS, 0, ErrorNo, 0, strMsg, _
+                      API_ERROR_MAX, 0)
         Return strMsg
     End Function
 

@@ -229,8 +229,8 @@ Public Class frmMain
         Dim ds As String
         Try
             ds = _
-                String.Format(AddZeros(Now.Day, 2) & "/" & Now.ToString("MMM", CultureInfo.InvariantCulture) & "/" & Now.Year & " " _
-                    & AddZeros(txtHour.Text, 2) & ":" & AddZeros(txtMin.Text, 2) & " " & txtAMPM.Text, "DD/MM/YYYY hh:mm tt")
+                AddZeros(Now.Day, 2) & "/" & Now.ToString("MMM", CultureInfo.InvariantCulture) & "/" & Now.Year & " " _
+                    & AddZeros(txtHour.Text, 2) & ":" & AddZeros(txtMin.Text, 2) & " " & txtAMPM.Text
             'Date Set to the settings date
             DateSetting = Date.ParseExact(ds, "dd/MMM/yyyy hh:mm tt", CultureInfo.InvariantCulture)
             'If time is already past by more than WARNING_TIME seconds then add extra day, as the countdown does
@@ -256,7 +256,7 @@ Public Class frmMain
     ''' "07". String arguments are converted to Integer first.
     ''' </summary>
     Private Function AddZeros(ByVal iValue As Integer, ByVal Length As Integer) As String
-        AddZeros = Val(iValue)
+        AddZeros = iValue
 
         Do Until Len(AddZeros) >= Length
             AddZeros = "0" & AddZeros
@@ -310,7 +310,7 @@ Public Class frmMain
 
             If vScrChange.Value = 2 Then
                 txtAMPM.Text = "AM"
-            ElseIf vScrChange.Value = "0" Then
+            ElseIf vScrChange.Value = 0 Then
                 txtAMPM.Text = "PM"
 
             End If
