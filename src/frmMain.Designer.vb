@@ -34,9 +34,9 @@ Partial Class frmMain
         Me.TextBox1 = New System.Windows.Forms.TextBox
         Me.lblTime = New System.Windows.Forms.Label
         Me.NotifyIcon = New System.Windows.Forms.NotifyIcon(Me.components)
-        Me.txtSysTray = New System.Windows.Forms.Button
+        Me.cmdSysTray = New System.Windows.Forms.Button
         Me.PictureBox1 = New System.Windows.Forms.PictureBox
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.cmdJoinCommunity = New System.Windows.Forms.Button
         Me.grpConfig.SuspendLayout()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -163,14 +163,14 @@ Partial Class frmMain
         Me.NotifyIcon.Text = "SysTry"
         Me.NotifyIcon.Visible = True
         '
-        'txtSysTray
+        'cmdSysTray
         '
-        Me.txtSysTray.Location = New System.Drawing.Point(223, 156)
-        Me.txtSysTray.Name = "txtSysTray"
-        Me.txtSysTray.Size = New System.Drawing.Size(90, 30)
-        Me.txtSysTray.TabIndex = 7
-        Me.txtSysTray.Text = "StstemTray"
-        Me.txtSysTray.UseVisualStyleBackColor = True
+        Me.cmdSysTray.Location = New System.Drawing.Point(223, 156)
+        Me.cmdSysTray.Name = "cmdSysTray"
+        Me.cmdSysTray.Size = New System.Drawing.Size(90, 30)
+        Me.cmdSysTray.TabIndex = 7
+        Me.cmdSysTray.Text = "StstemTray"
+        Me.cmdSysTray.UseVisualStyleBackColor = True
         '
         'PictureBox1
         '
@@ -183,14 +183,14 @@ Partial Class frmMain
         Me.PictureBox1.TabIndex = 9
         Me.PictureBox1.TabStop = False
         '
-        'Button1
+        'cmdJoinCommunity
         '
-        Me.Button1.Location = New System.Drawing.Point(108, 156)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(102, 30)
-        Me.Button1.TabIndex = 10
-        Me.Button1.Text = "Join Community"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmdJoinCommunity.Location = New System.Drawing.Point(108, 156)
+        Me.cmdJoinCommunity.Name = "cmdJoinCommunity"
+        Me.cmdJoinCommunity.Size = New System.Drawing.Size(102, 30)
+        Me.cmdJoinCommunity.TabIndex = 10
+        Me.cmdJoinCommunity.Text = "Join Community"
+        Me.cmdJoinCommunity.UseVisualStyleBackColor = True
         '
         'frmMain
         '
@@ -198,9 +198,9 @@ Partial Class frmMain
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackgroundImage = CType(resources.GetObject("$this.BackgroundImage"), System.Drawing.Image)
         Me.ClientSize = New System.Drawing.Size(318, 193)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.cmdJoinCommunity)
         Me.Controls.Add(Me.PictureBox1)
-        Me.Controls.Add(Me.txtSysTray)
+        Me.Controls.Add(Me.cmdSysTray)
         Me.Controls.Add(Me.lblTime)
         Me.Controls.Add(Me.grpConfig)
         Me.Controls.Add(Me.cmdShutDownNow)
@@ -229,10 +229,10 @@ Partial Class frmMain
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents lblTime1 As System.Windows.Forms.Label
     Friend WithEvents NotifyIcon As System.Windows.Forms.NotifyIcon
-    Friend WithEvents txtSysTray As System.Windows.Forms.Button
+    Friend WithEvents cmdSysTray As System.Windows.Forms.Button
     Friend WithEvents vScrChange As System.Windows.Forms.VScrollBar
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmdJoinCommunity As System.Windows.Forms.Button
 
 End Class

@@ -263,7 +263,7 @@ Public Class frmMain
         Loop
     End Function
 
-    Private Sub txtSysTray_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtSysTray.Click
+    Private Sub cmdSysTray_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSysTray.Click
         ' The tray icon is only given an image while the form is hidden, and double-clicking the
         ' icon clears it again.
         NotifyIcon.Icon = Me.Icon
@@ -326,7 +326,7 @@ Public Class frmMain
 
     End Sub
  
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub cmdJoinCommunity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdJoinCommunity.Click
         Dim url As String = "http://www.shutdown-tools.example/"
         Try
             System.Diagnostics.Process.Start(url)

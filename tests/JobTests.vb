@@ -256,7 +256,7 @@ Public Class JobTests
         Run(Sub()
                 WriteSettings("07:05 PM")
                 Main.Show()
-                Main.txtSysTray.PerformClick()
+                Main.cmdSysTray.PerformClick()
                 Assert.False(Main.Visible)
                 Assert.Same(Main.Icon, Main.NotifyIcon.Icon)
                 Raise(Main.NotifyIcon, "OnDoubleClick", EventArgs.Empty)
@@ -270,7 +270,7 @@ Public Class JobTests
         Run(Sub()
                 WriteSettings("07:05 PM")
                 Main.Show()
-                Main.Button1.PerformClick()
+                Main.cmdJoinCommunity.PerformClick()
             End Sub)
     End Sub
 End Class
