@@ -76,7 +76,7 @@ Friend Module APIFunctions
     ''' <summary>
     ''' Enables one privilege on the current process token and always returns 0.
     ''' </summary>
-    Function GrantPrivilege(ByVal PrivalageName As String) As Integer
+    Function GrantPrivilege(ByVal PrivilegeName As String) As Integer
         Dim hProcess, hToken As Long
         Dim tp, tpPrev As TOKEN_PRIVILEGES
         Dim bufferNeeded As Long
@@ -85,7 +85,7 @@ Friend Module APIFunctions
 
         OpenProcessToken(hProcess, TOKEN_ADJUST_PRIVILEGES Or TOKEN_QUERY, hToken)
 
-        LookupPrivilegeValue("", PrivalageName, tp.TheLuid.UsedPart)
+        LookupPrivilegeValue("", PrivilegeName, tp.TheLuid.UsedPart)
 
         tp.PrivilegeCount = 1
         tp.Attributes = SE_PRIVILEGE_ENABLED

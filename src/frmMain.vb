@@ -282,7 +282,7 @@ Public Class frmMain
     ''' and the down arrow gives 2, which decrements it. Minutes stay within 0..59 and hours within
     ''' 1..12.
     ''' </summary>
-    Private Sub vScrChange_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles vScrChange.ValueChanged
+    Private Sub vScrChange_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles vScrChange.ValueChanged
 
         If txtMin.Focused Then
             txtMin.SelectAll()
