@@ -5,8 +5,8 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>One test for each job of the program, through its own forms as a user drives them.</summary>
-Public Class JobTests
+''' <summary>One test for each thing the program does, through its own forms as a user drives them.</summary>
+Public Class ProgramTests
 
     Private Shared ReadOnly Property Main As frmMain
         Get
